@@ -35,6 +35,8 @@ internal partial class DroneHiveSounds {
 		public bool dead;
 	}
 
+	public struct DroneHive { }
+
 	[System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet = System.Runtime.InteropServices.CharSet.Ansi)]
 	public struct Vec2 {
 		public float x;

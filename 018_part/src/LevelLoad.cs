@@ -9,6 +9,8 @@ partial class LevelLoad
     [DllImport ("__Internal")]
     static extern UInt32 sNextLevel();
 
+    public struct localInstanceData { }
+
 
 
     /// <summary>

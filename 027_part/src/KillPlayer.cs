@@ -9,6 +9,8 @@ partial class KillPlayer
     [DllImport("__Internal", EntryPoint = "sKillEntity")]
     static extern void sKillEntity(IntPtr entity);
 
+    public struct localInstanceData { }
+
     public KillPlayer() {}
 
     static int getDataSize() {

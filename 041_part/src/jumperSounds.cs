@@ -49,6 +49,8 @@ partial class JumperSounds
         public IntPtr rechargedS;
     };
 
+    public struct Jumper { }
+
     //foreign functions that link to the engine
 
     [DllImport("__Internal")]

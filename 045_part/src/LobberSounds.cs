@@ -31,6 +31,8 @@ partial class LobberSounds
         public bool dead;
     };
 
+    public struct Lobber { }
+
     #endregion
 
     [DllImport("__Internal")]

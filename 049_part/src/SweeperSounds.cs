@@ -10,6 +10,8 @@ partial class SweeperSounds {
 		public IntPtr moveLaserS;
 		public bool dead;
 	};
+
+	public struct Sweeper { }
 	
 	public struct Vec2 {
 		public float x, y;

@@ -22,6 +22,8 @@ partial class Tip_OnlyClose
     [DllImport("__Internal")]
     static extern void sHideTip();
 
+    public struct localInstanceData { }
+
     /// <summary>
     /// The host sizes each trigger's per-instance storage from this struct's marshalled layout.
     /// </summary>

@@ -70,6 +70,8 @@ partial class WalkerSounds
 
     }
 
+    public struct Walker { }
+
     static int getDataSize()
     {
         return Marshal.SizeOf(typeof(WalkerScriptData));
