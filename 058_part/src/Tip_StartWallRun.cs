@@ -46,7 +46,7 @@ unsafe class Tip_StartWallRun
             else
                 if(time > 2.0f)
                 {
-                    sDisplayText("Tip_StartWallRun2.dds", "(2/2) ...you need ab upward force.",displayTime);
+                    sDisplayText("Tip_StartWallRun2.dds", "(2/2) ...you need an upward force.",displayTime);
                 }
                 else
                 {

@@ -555,7 +555,7 @@ class Tip_StorySegment1
 			sClearSubtitleBuffer();
 			sSubtitleBufferAddLocaleText(156);
 			sAddSubtitlePageFromBuffer(23 - curTime);
-			curTime = 24;
+			curTime = 23;
 			
 			sClearSubtitleBuffer();
 			sSubtitleBufferAddLocaleText(157);
