@@ -294,7 +294,7 @@ static MonoObject *call(struct instance *in, const char *method, char **args, in
             params[i] = in->block;
             blockGiven = 1;
         } else {
-            values[i] = calloc(1, mono_class_value_size(mono_class_from_mono_type(types[i]), NULL) + 16);
+            values[i] = calloc(1, mono_class_value_size(mono_class_from_mono_type(types[i]), NULL));
             fill(types[i], values[i], args, nargs, &next);
             params[i] = values[i];
         }
