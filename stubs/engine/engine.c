@@ -91,12 +91,19 @@ void sAddSceneKey(uint32_t key, const char *name)
     addKey(key);
 }
 
-void sRegisterFloatVariable(uint32_t key, float value)
+/* The index of the float variable KEY, or nvars when there is none. */
+static int findVariable(uint32_t key)
 {
-    say("sRegisterFloatVariable(%u, %g)", key, value);
     int i = 0;
     while (i < nvars && vars[i].key != key)
         i++;
+    return i;
+}
+
+void sRegisterFloatVariable(uint32_t key, float value)
+{
+    say("sRegisterFloatVariable(%u, %g)", key, value);
+    int i = findVariable(key);
     if (i == nvars)
         vars = realloc(vars, ++nvars * sizeof *vars);
     vars[i].key = key;
@@ -105,10 +112,8 @@ void sRegisterFloatVariable(uint32_t key, float value)
 
 float sGetFloatVariable(uint32_t key, float defaultValue)
 {
-    for (int i = 0; i < nvars; i++)
-        if (vars[i].key == key)
-            return vars[i].value;
-    return defaultValue;
+    int i = findVariable(key);
+    return i < nvars ? vars[i].value : defaultValue;
 }
 
 float sGetGameTime(void) { return gameTime; }
@@ -166,13 +171,15 @@ intptr_t sSoundManagerGenerateSoundInstance(const char *path)
     return nsounds;
 }
 
+static int known(intptr_t id) { return id > 0 && id <= nsounds; }
+
 static void setActive(intptr_t id, int on)
 {
-    if (id > 0 && id <= nsounds)
+    if (known(id))
         active[id] = on;
 }
 
-int sSoundInstanceIsActive(intptr_t id) { return id > 0 && id <= nsounds && active[id]; }
+int sSoundInstanceIsActive(intptr_t id) { return known(id) && active[id]; }
 
 void sSoundInstancePlay(intptr_t id, const float *pos, const float *forward)
 {
