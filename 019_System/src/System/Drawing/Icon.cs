@@ -40,11 +40,13 @@ namespace System.Drawing
                 palerr = GL.GetIconInfo(how, out width, out height);
                 if (palerr >= 0)
                 {
-                    // The handle is stored only when both calls succeed.
+                    // The handle is stored only when both calls succeed; else it is destroyed.
                     this.m_hicn = how;
                     this.m_cx = width;
                     this.m_cy = height;
                 }
+                else
+                    GL.DestroyIcon(how);
             }
             MISC.HandleAr(palerr);
         }
@@ -76,7 +78,8 @@ namespace System.Drawing
             PAL_ERROR palerr;
             IntPtr hicn;
             Int32 cx, cy;
-            // icon stays null unless both GL calls succeed.
+            // icon stays null unless both GL calls succeed; a handle made without its size is
+            // destroyed.
             Icon icon = null;
 
 
@@ -91,6 +94,8 @@ namespace System.Drawing
                     icon.m_cx = cx;
                     icon.m_cy = cy;
                 }
+                else
+                    GL.DestroyIcon(hicn);
             }
             MISC.HandleAr(palerr);
             return icon;

@@ -106,6 +106,7 @@ namespace System.Drawing {
 
             				pe = RN.CombineRegion(m_hrn, rbop, regionTemp.m_hrn, m_hrn);
 							MISC.HandleAr(pe);
+							regionTemp.Dispose();
 							break;
 
 						default:

@@ -188,16 +188,16 @@ namespace Microsoft.AGL.Common
 			{
 				switch (ar)
 				{
-					case PAL_ERROR.OutOfMemory:
+					case PAL_ERROR.OOM:
 						throw new System.OutOfMemoryException();
 
 					case PAL_ERROR.InvalidHandle:
 						throw new System.ObjectDisposedException("");
 						
-					case PAL_ERROR.InvalidParameter:
+					case PAL_ERROR.BadParam:
 						throw new System.ArgumentException();
 						
-					case PAL_ERROR.NotSupported:
+					case PAL_ERROR.Unimplemented:
 						throw new System.NotSupportedException();
 						
 					case PAL_ERROR.InvalidThreadId:
@@ -247,10 +247,15 @@ namespace Microsoft.AGL.Common
 			{
 				try
 				{
-					// Reads from the current position. The length is cut to int.
-					int cb = (int)stream.Length;
+					// Reads what is left from the current position, until the stream ends. The
+					// length is cut to int.
+					int cb = (int)(stream.Length - stream.Position);
 					rgb = new byte[cb];
-					stream.Read(rgb, 0, cb);
+					int cbGot = 0, cbRead;
+					while (cbGot < cb && (cbRead = stream.Read(rgb, cbGot, cb - cbGot)) > 0)
+						cbGot += cbRead;
+					if (cbGot < cb)
+						System.Array.Resize(ref rgb, cbGot);
 				}
 				catch (System.NotSupportedException)
 				{

@@ -55,8 +55,9 @@ namespace System.Drawing.Text
             Int32 System.Collections.IComparer.Compare(object a, object b)
             {
 
-                // Ordinal order puts uppercase first: "Tahoma" sorts before "arial".
-                return String.Compare(((FontFamily)a).Name, ((FontFamily)b).Name,
+                // Ordinal order puts uppercase first: "Tahoma" sorts before "arial". Null entries
+                // sort before all names.
+                return String.Compare(((FontFamily)a)?.Name, ((FontFamily)b)?.Name,
                 StringComparison.Ordinal);
             }
             #endregion
