@@ -296,6 +296,8 @@ class DroneSounds
         sSoundInstanceStop(localData.deathS);
         sSoundInstanceStop(localData.reflectS);
         sSoundInstanceStop(localData.impactS);
+        sSoundInstanceStop(localData.impactAliveS);
+        sSoundInstanceStop(localData.damageS);
     }
 
     static void destruct(ref DroneScriptData localData)
@@ -308,6 +310,8 @@ class DroneSounds
         sSoundInstanceStop(localData.deathS);
         sSoundInstanceStop(localData.reflectS);
         sSoundInstanceStop(localData.impactS);
+        sSoundInstanceStop(localData.impactAliveS);
+        sSoundInstanceStop(localData.damageS);
     }
 
     [DllImport("__Internal")]

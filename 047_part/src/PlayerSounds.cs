@@ -527,7 +527,12 @@ class PlayerSounds
         sSoundInstanceStop(localData.airRecoverS);
         sSoundInstanceStop(localData.prepareJumpS);
         sSoundInstanceStop(localData.fallToEdgeS);
+        sSoundInstanceStop(localData.ledgingS);
+        sSoundInstanceStop(localData.grabEdgeS);
+        sSoundInstanceStop(localData.climbEdgeS);
+        sSoundInstanceStop(localData.kickOffEdgeS);
         sSoundInstanceStop(localData.deathS);
+        sSoundInstanceStop(localData.respawnS);
 
         sSoundInstanceStop(localData.getHpS);
         sSoundInstanceStop(localData.getEnergyS);
@@ -571,7 +576,12 @@ class PlayerSounds
         sSoundInstanceStop(localData.airRecoverS);
         sSoundInstanceStop(localData.prepareJumpS);
         sSoundInstanceStop(localData.fallToEdgeS);
+        sSoundInstanceStop(localData.ledgingS);
+        sSoundInstanceStop(localData.grabEdgeS);
+        sSoundInstanceStop(localData.climbEdgeS);
+        sSoundInstanceStop(localData.kickOffEdgeS);
         sSoundInstanceStop(localData.deathS);
+        sSoundInstanceStop(localData.respawnS);
 
         sSoundInstanceStop(localData.getHpS);
         sSoundInstanceStop(localData.getEnergyS);

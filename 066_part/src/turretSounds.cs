@@ -150,6 +150,7 @@ internal class TurretSounds {
     sSoundInstanceStop(localData.stunS);
     sSoundInstanceStop(localData.damageS);
     sSoundInstanceStop(localData.activateS);
+    sSoundInstanceStop(localData.reflectS);
   }
 
   private static void destruct(ref TurretScriptData localData) {
@@ -159,5 +160,6 @@ internal class TurretSounds {
     sSoundInstanceStop(localData.stunS);
     sSoundInstanceStop(localData.damageS);
     sSoundInstanceStop(localData.activateS);
+    sSoundInstanceStop(localData.reflectS);
   }
 }
