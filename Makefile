@@ -10,7 +10,7 @@ scripts:
 	$(DOTNET_BUILD) Scripts.csproj
 
 vbnc:
-	$(DOTNET_BUILD) 013_vbnc/src/vbnc.vbproj
+	$(DOTNET_BUILD) src/vbnc/vbnc.vbproj
 
 $(ENGINE): stubs/engine/engine.c
 	mkdir -p bin
