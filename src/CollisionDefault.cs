@@ -55,12 +55,12 @@ class CollisionDefault {
     private static extern void sPrintError(string error);
     
     [DllImport("__Internal")]
-    private static extern ushort sGetPhysicsMaterialIndex(string error);
+    private static extern ushort sGetPhysicsMaterialIndex(string name);
     
     private static ushort defaultMaterial;
     private static ushort ceramic;
     
-    private static bool firstRun = false;
+    private static bool materialsLoaded = false;
 
     /// <summary>
     /// Reports the size of the per-instance data block, so it must follow any change to
@@ -77,10 +77,10 @@ class CollisionDefault {
         localData.hardImpactSound = sSoundManagerGenerateSoundInstance("sounds\\defaultHardImpact.cws", "defaultHardImpact");
         // Material indices are static and looked up once for all instances, while each init call
         // creates its own pair of sound instances.
-        if (!firstRun) {
+        if (!materialsLoaded) {
             defaultMaterial = sGetPhysicsMaterialIndex("default");
             ceramic = sGetPhysicsMaterialIndex("ceramic");
-            firstRun = true;
+            materialsLoaded = true;
         }
     }
     

@@ -75,11 +75,11 @@ internal class DIA_DEMI_LVL_EXL_12_Activate
 
     static void onEnter(ref localInstanceData data, System.IntPtr entity)
     {
-        System.IntPtr name = sIsPlayer(entity);
+        System.IntPtr player = sIsPlayer(entity);
         // The flag is checked first so the scene key is added at most once per instance; a
         // non-zero pointer from sIsPlayer marks the entity as the player, so other entities never
         // set the flag.
-        if (!data.registred && name.ToInt64() != 0)
+        if (!data.registred && player.ToInt64() != 0)
         {
             // Set before the native call, so even if sAddSceneKey triggers re-entry, the key is
             // not added again.

@@ -114,12 +114,12 @@ class DIA_DEMI_LVL_EXL_14_OkayOtherWay
         if(sGetGameTime() - data.time > 1.2f)
         {
             bool correctGameKey = !sGameKeyExists(key2);
-            IntPtr p = sIsPlayer(entity);
+            IntPtr player = sIsPlayer(entity);
 
             // Plays only when the player has not been on the other side, was not in the room when
             // this instance was set up, has not already triggered it, and the entity is the
             // player. A zero pointer from sIsPlayer means the entity is not the player.
-            if(correctGameKey && !data.beenInRoom && !data.opened && p.ToInt64() != 0)
+            if(correctGameKey && !data.beenInRoom && !data.opened && player.ToInt64() != 0)
             {
                 sAddSceneKey(key, "SkepicalyHard");
                 showSubtitles();

@@ -109,7 +109,7 @@ class DIA_DEMI_LVL_EXL_15_NotTooHard
         // We're going to filter for player enter only. The trigger is setup to also trigger for enemies etc.
 
 
-        bool itWorked = sGameKeyExists(key);
+        bool keyExists = sGameKeyExists(key);
 
 
 
@@ -117,7 +117,7 @@ class DIA_DEMI_LVL_EXL_15_NotTooHard
         // Player-only entry on the first pass: the story key must exist, the room must not have
         // been visited, and this trigger must not have opened before. A zero pointer from
         // sIsPlayer means the entity is not the player.
-        if ((itWorked)&&(!data.beenInRoom)&&(!data.opened) && player.ToInt64() != 0)
+        if ((keyExists)&&(!data.beenInRoom)&&(!data.opened) && player.ToInt64() != 0)
         {
             showSubtitles();
             sPlayerPlayerDialogue(entity, data.voiceOverS);

@@ -76,11 +76,11 @@ static void showSubtitles2()
 
     static void onEnter(ref localInstanceData data,IntPtr entity)
     {
-	  IntPtr Arg = (sIsPlayer(entity));
+	  IntPtr player = sIsPlayer(entity);
 
         // A zero handle from sIsPlayer means the entity is not the player; other entities never
         // trigger the line.
-        if(data.opened != true && !Arg.ToInt64().Equals(0))
+        if(!data.opened && player.ToInt64() != 0)
         { 
             showSubtitles();
 			sPlayerPlayerDialogue(entity, data.voiceOverS);
@@ -97,11 +97,11 @@ static void showSubtitles2()
 
     static void onExit(ref localInstanceData data,IntPtr entity)
     {
-	  IntPtr Arg = (sIsPlayer(entity));
+	  IntPtr player = sIsPlayer(entity);
 
         // Uses its own flag, so the exit line plays once whether or not the enter line already
         // played.
-        if(data.opened2 != true && !Arg.ToInt64().Equals(0))
+        if(!data.opened2 && player.ToInt64() != 0)
         { 
             showSubtitles2();
 			sPlayerPlayerDialogue(entity, data.voiceOverS2);

@@ -178,22 +178,22 @@ class DroneSounds
         {
             // The same distance value is used for the 130 cut-off and the ratio, so both must be
             // in the same units.
-            float distsq = sDistanceToListener(pos);
-            float mind = 1.0f;
+            float dist = sDistanceToListener(pos);
+            float pitch = 1.0f;
             float maxd = 100.0f;
             // The constant 30 extends the range to maxd + 30. It must match the 30 on the next
             // line, or the ratio stops reaching 0 exactly at the cut-off.
-            if (distsq < maxd + 30.0f)
+            if (dist < maxd + 30.0f)
             {
                 // The pitch is 1 at or beyond 130 units and rises as the listener gets closer: 1 +
                 // sqrt((130 - d) / 100). At d = 81 that gives 1 + sqrt(0.49) = 1.7; at d = 30 it
                 // gives 2.0; at d = 0 it gives about 2.14. The check above keeps the square root's
                 // argument positive.
-                float prop = ((maxd - distsq) + 30.0f) / maxd;
+                float prop = ((maxd - dist) + 30.0f) / maxd;
                 prop = (float)Math.Sqrt(prop);
-                mind += prop * (2.0f - 1.0f);
+                pitch += prop * (2.0f - 1.0f);
             }
-            sSoundInstancePitch(localData.chaseS, mind);
+            sSoundInstancePitch(localData.chaseS, pitch);
             sSoundInstancePlay(localData.chaseS, pos, forward);
         }
     }

@@ -70,9 +70,9 @@ class Tip_LifeInfo
     /// </summary>
     public struct localInstanceData
     {
-        public bool completedLevel;
+        public bool livesActivated;
         public bool isOpen;
-        public UInt32 introOverKey;
+        public UInt32 lifeCapActiveKey;
     }
 
     static int getDataSize()
@@ -84,10 +84,10 @@ class Tip_LifeInfo
     {
         // This is read once at init, so a player who unlocks lives while the zone exists will not
         // see the tip until the zone is initialised again.
-        data.completedLevel = sGameKeyExists(sHashString("LivesActivatedFirst"));
+        data.livesActivated = sGameKeyExists(sHashString("LivesActivatedFirst"));
         // Only the hash is kept; the key is checked on every onStay, so the tip can appear as soon
         // as the life cap becomes active.
-        data.introOverKey = sHashString("LifeCapActive");
+        data.lifeCapActiveKey = sHashString("LifeCapActive");
         data.isOpen = false;
     }
 
@@ -114,13 +114,13 @@ class Tip_LifeInfo
 
     static void onStay(ref localInstanceData data, IntPtr entity)
     {
-        if (data.completedLevel)
+        if (data.livesActivated)
         {
             IntPtr isPlayer = sIsPlayer(entity);
 
             // isOpen is set after the first showing and never cleared, so the tip shows at most
             // once per instance even if the player leaves and re-enters.
-            if (sGameKeyExists(data.introOverKey) && !data.isOpen && isPlayer.ToInt64() != 0)
+            if (sGameKeyExists(data.lifeCapActiveKey) && !data.isOpen && isPlayer.ToInt64() != 0)
             {
                 showTips(false);
                 data.isOpen = true;

@@ -96,7 +96,7 @@ class Tip_StorySegment1
 		public uint storyStorm4Key;
 		public uint storyTemple1Key;
 		public uint storyTemple2Key;
-		public uint subtitleActive;
+		public uint subtitleActiveKey;
 		public IntPtr voiceOverIntroS;
 		public IntPtr voiceOverWhite1S;
 		public IntPtr voiceOverWhite2S;
@@ -208,9 +208,8 @@ class Tip_StorySegment1
 		// Starts at zero so onStay does not fade anything before a voice has played.
 		data.voiceOverCurrent = IntPtr.Zero;
 		
-		// This field holds the hash of the game key name, not a flag. The enter and stay checks
-		// pass it to sGameKeyExists on every call.
-		data.subtitleActive = sHashString("StorySubtitleActive");
+		// The enter and stay checks pass this hash to sGameKeyExists on every call.
+		data.subtitleActiveKey = sHashString("StorySubtitleActive");
 	}
 	
 	/// <summary>
@@ -1020,7 +1019,7 @@ class Tip_StorySegment1
 		IntPtr isplayer = sIsPlayer(entity);
 		// The opened flag allows this to run only once for the life of the instance. Leaving and
 		// entering again does not replay it, because onExit never clears opened.
-		if (sGameKeyExists(data.subtitleActive) && data.opened == false && isplayer.ToInt64() != 0)
+		if (sGameKeyExists(data.subtitleActiveKey) && data.opened == false && isplayer.ToInt64() != 0)
 		{
 			// We only play the intial cutscene if we haven't opened before.
 			showSubtitles(ref data);
@@ -1041,7 +1040,7 @@ class Tip_StorySegment1
 		// stay tick.
 		IntPtr isplayer = sIsPlayer(entity);
 		//Check if the subtitle is active, and the intial cutscene hasn't been played yet.
-		if (sGameKeyExists(data.subtitleActive) && data.opened == false && isplayer.ToInt64() != 0)
+		if (sGameKeyExists(data.subtitleActiveKey) && data.opened == false && isplayer.ToInt64() != 0)
 		{
 			// We only play the intial cutscene if we haven't opened before.
 			showSubtitles(ref data);
