@@ -40,7 +40,7 @@ class DIA_DEMI_LVL_EXL_06_MakeSense
     static extern void sClearSubtitleBuffer();
 
     [DllImport("__Internal")]
-    static extern void sSubtitleBufferAddLocaleText(System.UInt32 index);
+    static extern void sSubtitleBufferAddLocaleText(UInt32 index);
     
     [DllImport("__Internal")]
     static extern void sAddSubtitlePageFromBuffer(float time);

@@ -98,5 +98,6 @@ internal class DIA_DEMI_LVL_EXL_12_Activate
     {
         
     }
+
+    #endregion
 }
-#endregion

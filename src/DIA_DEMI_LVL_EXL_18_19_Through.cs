@@ -93,7 +93,7 @@ internal class DIA_DEMI_LVL_EXL_18_19_Through
     {
         nint player = sIsPlayer(entity);
         // sIsPlayer returns zero for non-player entities; only the player triggers dialogue.
-        if(!data.beenInRoom && !data.opened && player != (nint)0)
+        if(!data.beenInRoom && !data.opened && player != 0)
         {
             float gameTime = sGetGameTime();
             // When "ThroughTimer" is unset the default is 5 seconds in the past, so the check

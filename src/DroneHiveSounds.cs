@@ -6,17 +6,17 @@ internal partial class DroneHiveSounds {
 	/// Bound with "__Internal", so these entry points are resolved in the host executable itself
 	/// rather than in a separate native library.
 	/// </summary>
-	[System.Runtime.InteropServices.DllImport("__Internal")]
+	[DllImport("__Internal")]
 	private static extern IntPtr sSoundManagerGenerateSoundInstance(string path);
-	[System.Runtime.InteropServices.DllImport("__Internal")]
-	private static extern void sSoundInstancePlay(IntPtr instanceId, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStruct)][System.Runtime.InteropServices.In] Vec3 pos, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStruct)][System.Runtime.InteropServices.In] Vec3 forward);
-	[System.Runtime.InteropServices.DllImport("__Internal")]
-	private static extern void sSoundInstanceSetAttribs(IntPtr instanceId, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStruct)][System.Runtime.InteropServices.In] Vec3 pos, [System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.LPStruct)][System.Runtime.InteropServices.In] Vec3 forward);
-	[System.Runtime.InteropServices.DllImport("__Internal")]
+	[DllImport("__Internal")]
+	private static extern void sSoundInstancePlay(IntPtr instanceId, [MarshalAs(UnmanagedType.LPStruct)][In] Vec3 pos, [MarshalAs(UnmanagedType.LPStruct)][In] Vec3 forward);
+	[DllImport("__Internal")]
+	private static extern void sSoundInstanceSetAttribs(IntPtr instanceId, [MarshalAs(UnmanagedType.LPStruct)][In] Vec3 pos, [MarshalAs(UnmanagedType.LPStruct)][In] Vec3 forward);
+	[DllImport("__Internal")]
 	private static extern void sSoundInstanceStop(IntPtr instanceId);
-	[System.Runtime.InteropServices.DllImport("__Internal")]
+	[DllImport("__Internal")]
 	private static extern bool sSoundInstanceIsActive(IntPtr instanceId);
-	[System.Runtime.InteropServices.DllImport("__Internal")]
+	[DllImport("__Internal")]
 	private static extern void sPrintError(string error);
 
 	/// <summary>
@@ -24,7 +24,7 @@ internal partial class DroneHiveSounds {
 	/// DroneHiveScriptData changes the block the host allocates.
 	/// </summary>
 	static int getDataSize() {
-		return System.Runtime.InteropServices.Marshal.SizeOf(typeof(DroneHiveScriptData));
+		return Marshal.SizeOf(typeof(DroneHiveScriptData));
 	}
 
 	public struct DroneHiveScriptData {
@@ -37,13 +37,13 @@ internal partial class DroneHiveSounds {
 
 	public struct DroneHive { }
 
-	[System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet = System.Runtime.InteropServices.CharSet.Ansi)]
+	[StructLayout(LayoutKind.Sequential, CharSet = CharSet.Ansi)]
 	public struct Vec2 {
 		public float x;
 		public float y;
 	}
 
-	[System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, CharSet = System.Runtime.InteropServices.CharSet.Ansi)]
+	[StructLayout(LayoutKind.Sequential, CharSet = CharSet.Ansi)]
 	public struct Vec3 {
 		public float x;
 		public float y;

@@ -61,7 +61,7 @@ class GoalkeeperSounds
     /// </summary>
     private static int getDataSize() 
     {
-        return System.Runtime.InteropServices.Marshal.SizeOf(typeof(LifePackScriptData));
+        return Marshal.SizeOf(typeof(LifePackScriptData));
     }
 
     /// <summary>

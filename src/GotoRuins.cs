@@ -74,7 +74,7 @@ class GotoRuins
     {
         if (data.completedLevel)
         {
-            if (sIsPlayer(entity) != (IntPtr)0 && sKeyPressed('E'))
+            if (sIsPlayer(entity) != IntPtr.Zero && sKeyPressed('E'))
             {
                 sGotoRuins();
                 // Hidden after the transition call, so the tip is cleared even though the player
@@ -88,7 +88,7 @@ class GotoRuins
     {
         if (data.completedLevel)
         {
-            if (sIsPlayer(entity) != (IntPtr)0)
+            if (sIsPlayer(entity) != IntPtr.Zero)
             {
                 sHideTip();
             }

@@ -45,7 +45,7 @@ internal class PlayerGunSounds
 	/// </summary>
 	static int getDataSize()
 	{
-    	return (Marshal.SizeOf(typeof(PlayerGunScriptData)));
+    	return Marshal.SizeOf(typeof(PlayerGunScriptData));
 	}
 
 	/// <summary>
@@ -118,13 +118,13 @@ internal class PlayerGunSounds
 	{
     	switch (bulletIndex)
     	{
-        	case (0):
+        	case 0:
             	sSoundInstancePlay(localData.normalFireS, pos, forward);
             	break;
-        	case (1):
+        	case 1:
             	sSoundInstancePlay(localData.mediumFireS, pos, forward);
             	break;
-        	case (2):
+        	case 2:
             	sSoundInstancePlay(localData.strongFireS, pos, forward);
             	break;
     	}
@@ -139,13 +139,13 @@ internal class PlayerGunSounds
 	{
     	switch (bulletIndex)
     	{
-        	case (0):
+        	case 0:
             	sSoundInstancePlay(localData.normalImpactS, pos, forward);
             	break;
-        	case (1):
+        	case 1:
             	sSoundInstancePlay(localData.mediumImpactS, pos, forward);
             	break;
-        	case (2):
+        	case 2:
             	sSoundInstancePlay(localData.strongImpactS, pos, forward);
             	break;
     	}

@@ -4,10 +4,6 @@ using Turret = TurretSounds.Turret;
 
 partial class PrismTurretSounds
 {
-    #region Enums
-
-    #endregion
-
     #region Structs
 
     // Script using structs

@@ -47,7 +47,7 @@ class Tip_Experiment {
 
     static void onEnter(ref localInstanceData data, IntPtr entity) {
         // dont do anything besides display the tip if its a player
-        if (((Int64)sIsPlayer(entity)) != 0) {
+        if (sIsPlayer(entity).ToInt64() != 0) {
             // Passing startTime itself means it is still -1 on the first entry, which takes the
             // recording branch; on later entries it is non-negative and the tip is only
             // redisplayed.
@@ -56,7 +56,7 @@ class Tip_Experiment {
     }
 
     static void onStay(ref localInstanceData data, IntPtr entity) {
-        if (((Int64)sIsPlayer(entity)) != 0) {
+        if (sIsPlayer(entity).ToInt64() != 0) {
             // This is the elapsed time since the first display, normally zero or more. For
             // example, game time 12.0 with startTime 10.0 gives 2.0, so startTime is never reset
             // here.
@@ -67,7 +67,7 @@ class Tip_Experiment {
     }
 
     static void onExit(ref localInstanceData data, IntPtr entity) {
-        if (((Int64)sIsPlayer(entity)) != 0) {
+        if (sIsPlayer(entity).ToInt64() != 0) {
             // This fades over 0.5, matching the 0.5 used when the tip first appears.
             sFadeOutText(0.5f);
         }

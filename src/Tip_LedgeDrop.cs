@@ -60,7 +60,7 @@ internal class Tip_LedgeDrop
 
 	static int getDataSize()
 	{
-		return System.Runtime.InteropServices.Marshal.SizeOf(typeof(localInstanceData));
+		return Marshal.SizeOf(typeof(localInstanceData));
 	}
 
 

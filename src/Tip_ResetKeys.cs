@@ -50,7 +50,7 @@ class Tip_ResetKeys
 	{	
 		// A nonzero pointer from sIsPlayer marks the entity as the player; other entities entering
 		// the area show nothing.
-		if ( sIsPlayer( entity ) != (IntPtr)0 )
+		if ( sIsPlayer( entity ) != IntPtr.Zero )
 		{	
 			displayTip( data.startTime, ref data, 0.5f );
 		}
@@ -58,7 +58,7 @@ class Tip_ResetKeys
 	
 	static void onStay( ref localInstanceData data, IntPtr entity )
 	{	
-		if ( sIsPlayer( entity ) != (IntPtr)0 )
+		if ( sIsPlayer( entity ) != IntPtr.Zero )
 		{	
 			float t = sGetGameTime() - data.startTime;
 			displayTip( t, ref data, 0.0f );	
@@ -67,7 +67,7 @@ class Tip_ResetKeys
 	
 	static void onExit( ref localInstanceData data, IntPtr entity )
 	{		
-		if ( sIsPlayer( entity ) != (IntPtr)0 )
+		if ( sIsPlayer( entity ) != IntPtr.Zero )
 		{
 			sFadeOutText( 0.5f );		
 		}

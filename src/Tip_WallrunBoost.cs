@@ -92,7 +92,7 @@ internal class Tip_WallrunBoost
     {
         // Non-player entities are ignored here, so they never show the tip or change isOpen or
         // opened.
-        if (sIsPlayer(entity) == (nint)0)
+        if (sIsPlayer(entity) == 0)
         {
             return;
         }
@@ -110,7 +110,7 @@ internal class Tip_WallrunBoost
 
     private static void onExit(ref localInstanceData data, nint entity)
     {
-        if (sIsPlayer(entity) != (nint)0)
+        if (sIsPlayer(entity) != 0)
         {
             sHideTip();
         }
